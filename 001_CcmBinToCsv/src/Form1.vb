@@ -71,7 +71,7 @@ Public Class Form1
         'While the Destination field is included for control purposes, there's no need for a pre-existing filename in the Destination box
         'File existence checks are done elsewhere before converting
 
-        lblStatus.Text = "Select source file"
+        lblStatus.Text = "Select destination file"
         fileDialogDest.InitialDirectory = System.IO.Path.GetDirectoryName(txtSource.Text)
         If fileDialogDest.ShowDialog = Windows.Forms.DialogResult.Cancel Then Exit Sub
         txtDest.Text = fileDialogDest.FileName
@@ -448,7 +448,7 @@ Public Class Form1
 
                         ' The magnitude is always written in decimal with one place; sWriteFormat
                         ' is not applied here.
-                        sOutput &= sStringHead & dMagnitude.ToString("f1")
+                        sOutput &= dMagnitude.ToString("f1")
                         ' The last pair starts at iFrameCount - 2, so no comma follows it.
                         If n < iFrameCount - 2 Then sOutput &= ","
                     Next
@@ -846,13 +846,11 @@ ConversionCancel:
         miTdFrames = 0
 
         'Extract details of the file and try and infer the number of valid frames
-        If miTdBlockSize > 0 Then miTdFrames = (New System.IO.FileInfo(msSrcBase & "_TD.BIN")).Length / (miNumMics * miTdBlockSize * BYTES_PER_INT)
+        If miTdBlockSize > 0 Then miTdFrames = (New System.IO.FileInfo(msSrcBase & "_TD.BIN")).Length \ (miNumMics * miTdBlockSize * BYTES_PER_INT)
         ' Frames = file length / (mics * block size * 4 bytes). With 4 mics and a block size of
-        ' 256 a frame is 4096 bytes, so a 10,000,000 byte file gives 2441.4, stored as 2441. The
-        ' division is floating-point and the Long conversion rounds to nearest, so a trailing
-        ' partial frame of more than half a frame is counted; reading it then hits end of file and
-        ' ends the loop.
-        If miFdBlocksize > 0 Then miFdFrames = (New System.IO.FileInfo(msSrcBase & "_FD.BIN")).Length / (miNumMics * miFdBlocksize * BYTES_PER_INT)
+        ' 256 a frame is 4096 bytes, so a 10,000,000 byte file gives 2441. The division is an
+        ' integer one, so a trailing partial frame is never counted.
+        If miFdBlocksize > 0 Then miFdFrames = (New System.IO.FileInfo(msSrcBase & "_FD.BIN")).Length \ (miNumMics * miFdBlocksize * BYTES_PER_INT)
         ' Appends to the text reset in btnSource_Click; without that reset the frame counts would
         ' accumulate.
         chkConvertFd.Text = chkConvertFd.Text & " (" & miFdFrames.ToString & " frames)"
@@ -914,7 +912,7 @@ ConversionCancel:
         Dim sDir As String
 
         'XML must be present to begin processing
-        If Not System.IO.File.Exists(msSrcBase & ".XML") Then
+        If Not System.IO.File.Exists(msSrcBase & ".xml") Then
             MessageBox.Show("Source configuration XML file does not exist")
             Return False
         End If

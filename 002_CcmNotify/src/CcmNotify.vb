@@ -67,6 +67,9 @@ Public Class CcmNotify
 
     Private Sub Form1_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         CloseNotifyPipe()
+        ' Mono's NotifyIcon does not join the form's components, and left to its finalizer it holds
+        ' up the end of the program, so it is disposed here.
+        CcmNotifyIcon.Dispose()
     End Sub
 
 #End Region
