@@ -95,19 +95,18 @@ Public Class NotifyTests
         Assert.True(mForm.Visible)
     End Sub
 
-    <Fact>
-    Public Sub ShowsTheStatusOfEachTick()
-        Open("-panel")
-        mService = New PipeService(&H801FUI)
-        Tick()
-        Assert.Equal({"Service Running/LimeGreen", "No Errors/LimeGreen", "USB Connected/LimeGreen", "Power On/LimeGreen",
-                      "CCM Available/LimeGreen", "CCM Open/LimeGreen", "I/O Active/LimeGreen"}, Lines())
-    End Sub
-
     Private Sub Expect(ByVal status As UInteger, ByVal ParamArray expected() As String)
         mService.Status = status
         Tick()
         Assert.Equal(expected, Lines())
+    End Sub
+
+    <Fact>
+    Public Sub ShowsTheStatusOfEachTick()
+        Open("-panel")
+        mService = New PipeService(0)
+        Expect(&H801FUI, "Service Running/LimeGreen", "No Errors/LimeGreen", "USB Connected/LimeGreen", "Power On/LimeGreen",
+               "CCM Available/LimeGreen", "CCM Open/LimeGreen", "I/O Active/LimeGreen")
     End Sub
 
     <Fact>
