@@ -467,6 +467,7 @@ Public Class Form1
 
             Next
             pbarStatus.Increment(1)
+            Application.DoEvents()
             iFrame += 1
 
         Loop
@@ -609,6 +610,7 @@ ConversionCancel:
 
             Next
             pbarStatus.Increment(1)
+            Application.DoEvents()
             iFrame += 1
 
         Loop

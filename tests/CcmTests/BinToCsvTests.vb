@@ -229,17 +229,21 @@ Public Class BinToCsvTests
     End Sub
 
     <Fact>
-    Public Sub CancelWritesNoFrequencyDomainFrames()
-        WriteRun()
+    Public Sub CancelStopsTheRunningPass()
+        WriteRun(5000, 5000)
         ChooseSource("run.xml")
         Using pTimer As New Timer With {.Interval = 1}
-            AddHandler pTimer.Tick, Sub() If mForm.lblStatus.Text.StartsWith("Converting") Then mForm.btnCancel.PerformClick()
+            AddHandler pTimer.Tick, Sub() If mForm.pbarStatus.Value > mForm.pbarStatus.Minimum Then mForm.btnCancel.PerformClick()
             pTimer.Start()
-            Threading.Thread.Sleep(20)
             Start()
+            Assert.Equal("Conversion cancelled", mForm.lblStatus.Text)
+            Assert.InRange(Csv("run_TD.CSV").Length, 1 + 3, 3 * 5000)
+            Assert.False(File.Exists(Run("run_FD.CSV")))
+            mForm.chkConvertTd.Checked = False
+            Start("Yes")
+            Assert.Equal("Conversion cancelled", mForm.lblStatus.Text)
+            Assert.InRange(Csv("run_FD.CSV").Length, 2 + 2, 2 * 5000)
         End Using
-        Assert.Equal("Conversion cancelled", mForm.lblStatus.Text)
-        Assert.False(File.Exists(Run("run_FD.CSV")))
     End Sub
 
 End Class
