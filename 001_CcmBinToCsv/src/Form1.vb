@@ -86,18 +86,17 @@ Public Class Form1
 
         Dim iRet As Integer
 
+        lblStatus.Text = "Select source file"
+        If fileDialogSource.ShowDialog = Windows.Forms.DialogResult.Cancel Then Exit Sub
+
         chkTranspose.Enabled = False
 
         'reset the FD/TD checkbox contents
         chkConvertFd.Text = "Convert frequency-domain data?"
         chkConvertTd.Text = "Convert time-domain data?"
 
-        ' Resets before the dialog opens, so cancelling leaves sizes and paths cleared while the
-        ' controls keep their previous state.
+        ' Resets only once a file is chosen, so cancelling the dialog keeps the loaded source.
         InitializeVariables()
-
-        lblStatus.Text = "Select source file"
-        If fileDialogSource.ShowDialog = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
         'Assume XML selection to start
         txtSource.Text = fileDialogSource.FileName
@@ -106,16 +105,17 @@ Public Class Form1
         ' conversions append "_TD.BIN" or "_FD.BIN".
         msSrcBase = System.IO.Path.GetDirectoryName(fileDialogSource.FileName) + "\" + System.IO.Path.GetFileNameWithoutExtension(fileDialogSource.FileName)
 
-        'Determine filetype based on name
-        If msSrcBase.ToUpper.Contains("_TD") Then
+        'Determine filetype based on name, looking only past the folder
+        Dim iName As Integer = msSrcBase.LastIndexOf("\")
+        If msSrcBase.ToUpper.IndexOf("_TD", iName) >= 0 Then
             ' The base keeps everything before "_TD", e.g. "run_TD.bin" gives "run". The FD test
             ' runs on the already shortened base, so when both markers appear the one earlier in
             ' the name decides the type.
-            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_TD"))
+            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_TD", iName))
             miSelectionType = SELECTION_TD
         End If
-        If msSrcBase.ToUpper.Contains("_FD") Then
-            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_FD"))
+        If msSrcBase.ToUpper.IndexOf("_FD", iName) >= 0 Then
+            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_FD", iName))
             miSelectionType = SELECTION_FD
         End If
 
@@ -403,7 +403,7 @@ Public Class Form1
         iLastFrame = Math.Min(miFdFrames - 1, sliderLast.Value)
 
         'Move the file pointer to the first frame
-        pReader.BaseStream.Seek(iFirstFrame * iNumInts * BYTES_PER_INT, System.IO.SeekOrigin.Begin)
+        pReader.BaseStream.Seek(CLng(iFirstFrame) * iNumInts * BYTES_PER_INT, System.IO.SeekOrigin.Begin)
 
         'Initialize progress bar
         pbarStatus.Minimum = iFirstFrame
@@ -556,7 +556,7 @@ ConversionCancel:
         iLastFrame = Math.Min(miTdFrames - 1, sliderLast.Value)
 
         'Move the file pointer to the first frame
-        pReader.BaseStream.Seek(iFirstFrame * iNumInts * BYTES_PER_INT, System.IO.SeekOrigin.Begin)
+        pReader.BaseStream.Seek(CLng(iFirstFrame) * iNumInts * BYTES_PER_INT, System.IO.SeekOrigin.Begin)
 
         'Initialize progress bar
         pbarStatus.Minimum = iFirstFrame
@@ -804,9 +804,8 @@ ConversionCancel:
     End Function
 
     ''' <summary>
-    ''' Returns False on end of file or cancel, which ends the caller's frame loop. Any other read
-    ''' error is shown and True is still returned, so the caller writes that frame with unread
-    ''' entries left at zero.
+    ''' Returns False on end of file, cancel or a read error (which is shown), and so ends the
+    ''' caller's frame loop without writing that frame.
     ''' </summary>
     Private Function ReadFrame(ByVal binReader As System.IO.BinaryReader, ByVal buffer() As Integer, ByVal framesize As Integer)
 
@@ -831,7 +830,8 @@ ConversionCancel:
             Return False
         Catch pEx As SystemException
             MessageBox.Show("Error reading data: " & pEx.Message)
-            'The application may be in a bad state and we may want to terminate the conversion
+            'The application may be in a bad state, so the conversion of this file ends here
+            Return False
         End Try
 
         Return True
@@ -848,11 +848,11 @@ ConversionCancel:
         miTdFrames = 0
 
         'Extract details of the file and try and infer the number of valid frames
-        If miTdBlockSize > 0 Then miTdFrames = (New System.IO.FileInfo(msSrcBase & "_TD.BIN")).Length \ (miNumMics * miTdBlockSize * BYTES_PER_INT)
+        If miTdBlockSize > 0 AndAlso System.IO.File.Exists(msSrcBase & "_TD.BIN") Then miTdFrames = (New System.IO.FileInfo(msSrcBase & "_TD.BIN")).Length \ (miNumMics * miTdBlockSize * BYTES_PER_INT)
         ' Frames = file length / (mics * block size * 4 bytes). With 4 mics and a block size of
         ' 256 a frame is 4096 bytes, so a 10,000,000 byte file gives 2441. The division is an
         ' integer one, so a trailing partial frame is never counted.
-        If miFdBlocksize > 0 Then miFdFrames = (New System.IO.FileInfo(msSrcBase & "_FD.BIN")).Length \ (miNumMics * miFdBlocksize * BYTES_PER_INT)
+        If miFdBlocksize > 0 AndAlso System.IO.File.Exists(msSrcBase & "_FD.BIN") Then miFdFrames = (New System.IO.FileInfo(msSrcBase & "_FD.BIN")).Length \ (miNumMics * miFdBlocksize * BYTES_PER_INT)
         ' Appends to the text reset in btnSource_Click; without that reset the frame counts would
         ' accumulate.
         chkConvertFd.Text = chkConvertFd.Text & " (" & miFdFrames.ToString & " frames)"
@@ -875,8 +875,8 @@ ConversionCancel:
         Dim iNumFrames As Integer
         If sliderFirst.Enabled Then
             ' The range covers the longer stream, e.g. 100 TD frames and 40 FD frames give 0..99,
-            ' and DoConversionFd then stops at frame 39.
-            iNumFrames = Math.Max(miFdFrames, miTdFrames) - 1
+            ' and DoConversionFd then stops at frame 39. With no frames at all the range is 0..0.
+            iNumFrames = Math.Max(Math.Max(miFdFrames, miTdFrames) - 1, 0)
         Else
             iNumFrames = 0
         End If
@@ -928,9 +928,9 @@ ConversionCancel:
         End If
 
         'Test for FD source and dest file and check what to do
-        If miFdLogging > 0 Then
-            ' Gated on the logging setting, not on chkConvertFd, so an existing FD output is
-            ' offered for deletion even when FD conversion is unchecked.
+        If miFdLogging > 0 And chkConvertFd.Checked Then
+            ' Only a domain that is about to be converted needs its binary, or has its old
+            ' output offered for deletion.
             If System.IO.File.Exists(msSrcBase & "_FD.BIN") = False Then
                 MessageBox.Show("Frequency domain binary data file does not exist")
                 Return False
@@ -943,7 +943,7 @@ ConversionCancel:
         End If
 
         'Test for TD source and dest file and check what to do
-        If miTdLogging > 0 Then
+        If miTdLogging > 0 And chkConvertTd.Checked Then
             If System.IO.File.Exists(msSrcBase & "_TD.BIN") = False Then
                 MessageBox.Show("Time domain binary data file does not exist")
                 Return False

@@ -133,12 +133,17 @@ Public Class CcmNotify
             mService = New ServiceProcess.ServiceController("CcmService")
             CloseNotifyPipe()
 
-            If (mService.Status <> ServiceProcess.ServiceControllerStatus.Running) Then
-                ' The service-present bit is cleared only when the service is confirmed not
-                ' running, which turns the panel grey or red. Otherwise the last status word is
-                ' kept, and the pipe is reopened on the next tick.
+            Try
+                If (mService.Status <> ServiceProcess.ServiceControllerStatus.Running) Then
+                    ' The service-present bit is cleared only when the service is confirmed not
+                    ' running, which turns the panel grey or red. Otherwise the last status word is
+                    ' kept, and the pipe is reopened on the next tick.
+                    mdwStatus = mdwStatus And &HBFFFFFFFUI
+                End If
+            Catch pEx As InvalidOperationException
+                ' Status throws when the service is not installed, which counts as not running.
                 mdwStatus = mdwStatus And &HBFFFFFFFUI
-            End If
+            End Try
         End Try
 
     End Sub

@@ -86,6 +86,25 @@ Public Class BinToCsvTests
         Assert.True(mForm.chkConvertTd.Checked And mForm.chkConvertFd.Checked)
         Assert.Equal(2, mForm.sliderLast.Maximum)
         Assert.Equal("Ready", mForm.lblStatus.Text)
+        Answering(AddressOf mForm.btnSource.PerformClick)
+        Assert.Equal("Convert time-domain data? (3 frames)", mForm.chkConvertTd.Text)
+        Assert.Empty(Start())
+        Assert.Equal("Conversion complete", mForm.lblStatus.Text)
+    End Sub
+
+    <Fact>
+    Public Sub MissingOrEmptyBinariesHaveNoFrames()
+        WriteRun()
+        File.Delete(Run("run_FD.BIN"))
+        Assert.Empty(ChooseSource("run.xml"))
+        Assert.Equal("Convert frequency-domain data? (0 frames)", mForm.chkConvertFd.Text)
+        Assert.False(mForm.chkConvertFd.Checked)
+        Assert.Empty(Start())
+        Assert.Equal(1 + 4 * 3, Csv("run_TD.CSV").Length)
+        WriteRun(0, 0)
+        Assert.Empty(ChooseSource("run.xml"))
+        Assert.False(mForm.chkConvertTd.Checked Or mForm.chkConvertFd.Checked)
+        Assert.Equal(0, mForm.sliderLast.Maximum)
     End Sub
 
     <Fact>
@@ -97,6 +116,12 @@ Public Class BinToCsvTests
         ChooseSource("run_FD.BIN")
         Assert.True(mForm.chkConvertFd.Checked And mForm.chkConvertTd.Enabled)
         Assert.False(mForm.chkConvertTd.Checked)
+        Directory.CreateDirectory(Run("a_td"))
+        For Each sName As String In {"run.xml", "run_TD.BIN", "run_FD.BIN"}
+            File.Move(Run(sName), Run("a_td/" & sName))
+        Next
+        Assert.Empty(ChooseSource("a_td/run.xml"))
+        Assert.True(mForm.chkConvertTd.Checked And mForm.chkConvertFd.Checked)
     End Sub
 
     <Fact>
@@ -144,6 +169,21 @@ Public Class BinToCsvTests
         Start()
         Assert.Equal(1 + 3 * 3, Csv("run_TD.CSV").Length)
         Assert.Equal({"M0,100,101,102,103", "M1,110,111,112,113"}, Csv("run_FD.CSV").Skip(2))
+    End Sub
+
+    <Fact>
+    Public Sub FirstFrameBeyondTwoGigabytes()
+        WriteRun(1, 1)
+        Using pWriter As New BinaryWriter(File.OpenWrite(Run("run_TD.BIN")))
+            pWriter.BaseStream.Position = 24L * 99999999
+            For Each iValue As Integer In {1, 2, 3, 11, 12, 13}
+                pWriter.Write(iValue)
+            Next
+        End Using
+        ChooseSource("run_TD.BIN")
+        mForm.txtFirst.Text = "99999999"
+        Start()
+        Assert.Equal({"M0,M1", "1,11", "2,12", "3,13"}, Csv("run_TD.CSV"))
     End Sub
 
     <Fact>
@@ -240,7 +280,7 @@ Public Class BinToCsvTests
             Assert.InRange(Csv("run_TD.CSV").Length, 1 + 3, 3 * 5000)
             Assert.False(File.Exists(Run("run_FD.CSV")))
             mForm.chkConvertTd.Checked = False
-            Start("Yes")
+            Start()
             Assert.Equal("Conversion cancelled", mForm.lblStatus.Text)
             Assert.InRange(Csv("run_FD.CSV").Length, 2 + 2, 2 * 5000)
         End Using
