@@ -84,8 +84,6 @@ Public Class Form1
 
     Private Sub btnSource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSource.Click
 
-        Dim iRet As Integer
-
         lblStatus.Text = "Select source file"
         If fileDialogSource.ShowDialog = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
@@ -354,8 +352,6 @@ Public Class Form1
 
         Dim m As Integer
         Dim n As Integer
-        Dim r As Integer
-        Dim c As Integer
 
         Dim pWriter As System.IO.StreamWriter
         Dim pReader As System.IO.BinaryReader
@@ -493,8 +489,6 @@ ConversionCancel:
 
         Dim iNumInts As Integer
 
-        Dim iRow As Integer
-        Dim iColumn As Integer
         Dim iNumRows As Integer
         Dim iNumColumns As Integer
 
@@ -657,9 +651,6 @@ ConversionCancel:
     Private Sub InitializeControls()
 
         'Set up various controls in a default state
-
-        Dim iMajorVersion As Integer
-        Dim iMinorVersion As Integer
 
         Me.Text = Me.Text & " v" & My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.Minor.ToString
 
