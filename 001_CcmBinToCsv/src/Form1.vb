@@ -104,16 +104,16 @@ Public Class Form1
         msSrcBase = System.IO.Path.GetDirectoryName(fileDialogSource.FileName) + "\" + System.IO.Path.GetFileNameWithoutExtension(fileDialogSource.FileName)
 
         'Determine filetype based on name, looking only past the folder
-        Dim iName As Integer = msSrcBase.LastIndexOf("\")
-        If msSrcBase.ToUpper.IndexOf("_TD", iName) >= 0 Then
+        Dim iFolderEnd As Integer = msSrcBase.LastIndexOf("\")
+        If msSrcBase.ToUpper.IndexOf("_TD", iFolderEnd) >= 0 Then
             ' The base keeps everything before "_TD", e.g. "run_TD.bin" gives "run". The FD test
             ' runs on the already shortened base, so when both markers appear the one earlier in
             ' the name decides the type.
-            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_TD", iName))
+            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_TD", iFolderEnd))
             miSelectionType = SELECTION_TD
         End If
-        If msSrcBase.ToUpper.IndexOf("_FD", iName) >= 0 Then
-            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_FD", iName))
+        If msSrcBase.ToUpper.IndexOf("_FD", iFolderEnd) >= 0 Then
+            msSrcBase = msSrcBase.Substring(0, msSrcBase.ToUpper.IndexOf("_FD", iFolderEnd))
             miSelectionType = SELECTION_FD
         End If
 

@@ -403,12 +403,12 @@ Public Class CcmNotify
 
     Private Sub timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timer1.Tick
         ' The status is captured before the query so that a change can be detected.
-        Dim dwLastPcs As UInteger = mdwStatus
+        Dim dwLastStatus As UInteger = mdwStatus
 
         QueryStatus()
         ' The panel and the tray notices are refreshed only when the status word changes. A
         ' start-up status of 0 shows no change until a query first succeeds or the service starts.
-        If mdwStatus <> dwLastPcs Then
+        If mdwStatus <> dwLastStatus Then
             UpdateStatusDisplay(False)
             ShowNotifyBalloonMessage()
         End If
